@@ -1,0 +1,63 @@
+Namespace MPsconi
+Public Class GuiAmbiente
+    Inherits MediaPortal.GUI.Library.GUIWindow
+    ''' <summary>
+    ''' The numbers given to SkinControl must match control ids 10 and 11 in sconiAmbiente.xml, or
+    ''' these fields stay Nothing.
+    ''' </summary>
+    <MediaPortal.GUI.Library.SkinControl(10)> _
+    Protected List_Ambiente As MediaPortal.GUI.Library.GUIListControl = Nothing
+    <MediaPortal.GUI.Library.SkinControl(11)> _
+    Protected List_Ambiente_Aktions As MediaPortal.GUI.Library.GUIListControl = Nothing
+
+    Public Sub New()
+        ' This window id is what the window manager uses to find and activate this page.
+        GetID = 5262
+    End Sub
+
+
+    Public Overloads Overrides Function Init() As Boolean
+        ' The skin file is looked up in the folder of the currently active skin.
+        Return Load(MediaPortal.GUI.Library.GUIGraphicsContext.Skin + "\sconiAmbiente.xml")
+    End Function
+    Public Overrides Sub DeInit()
+    End Sub
+    Public Overrides Sub OnAction(ByVal [action] As MediaPortal.GUI.Library.Action)
+        ' The base call handles the move first, so the index read below is the newly selected
+        ' scene.
+        MyBase.OnAction(action)
+        If [action].wID = MediaPortal.GUI.Library.Action.ActionType.ACTION_MOVE_UP Or [action].wID = MediaPortal.GUI.Library.Action.ActionType.ACTION_MOVE_DOWN Then
+
+            If Me.List_Ambiente.Focus = True Then
+                List_Ambiente_Aktions.Clear()
+                ' Single quotes are doubled to keep a scene name inside the SQL literal. Only the
+                ' first matching row's ID is used.
+                Dim AmbientenID As New myDB("SELECT * FROM tbl_Ambiente WHERE Ambientename = '" & Replace(List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "'", "''") & "'", 0, False)
+                Dim AmbAktions As New myDB("SELECT * FROM tbl_AmbAktionen WHERE AmbienteID=" & Convert.ToInt32(AmbientenID.DatenausgabeAsString("ID", 0)), 0, False)
+
+                For i As Integer = 0 To AmbAktions.Dcount - 1
+                    Me.List_Ambiente_Aktions.Add(New MediaPortal.GUI.Library.GUIListItem(AmbAktions.DatenausgabeAsString("AmbAction", i)))
+                Next
+            End If
+
+        End If
+    End Sub
+    Protected Overrides Sub OnPageLoad()
+        MyBase.OnPageLoad()
+        Call LoadAmbienteFromDB()
+    End Sub
+
+
+    Protected Overrides Sub OnClicked(ByVal controlId As Integer, ByVal control As MediaPortal.GUI.Library.GUIControl, ByVal actionType As MediaPortal.GUI.Library.Action.ActionType)
+        MyBase.OnClicked(controlId, control, actionType)
+    End Sub
+    Private Sub LoadAmbienteFromDB()
+        Dim Ambiente As New myDB("SELECT * FROM tbl_Ambiente", 0, False)
+        For i As Integer = 0 To Ambiente.Dcount - 1
+            Me.List_Ambiente.Add(New MediaPortal.GUI.Library.GUIListItem(Ambiente.DatenausgabeAsString("Ambientename", i)))
+        Next
+
+    End Sub
+
+End Class
+End Namespace
