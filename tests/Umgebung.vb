@@ -83,4 +83,25 @@ Public Class Umgebung
         End Try
         Return Ausgabe.ToString()
     End Function
+    ''' <summary>
+    ''' Erzeugt und registriert jedes Fenster des Plug-ins wie der Host; gibt das Hauptfenster zurück.
+    ''' </summary>
+    Public Shared Function FensterRegistrieren() As MPsconi.GUISconi
+        For Each Typ As Type In GetType(myDB).Assembly.GetTypes()
+            If Typ.IsSubclassOf(GetType(GUIWindow)) Then
+                Dim Fenster As GUIWindow = DirectCast(Activator.CreateInstance(Typ), GUIWindow)
+                GUIWindowManager.Add(Fenster)
+                Fenster.Init()
+            End If
+        Next
+        Return DirectCast(GUIWindowManager.GetWindow(5260), MPsconi.GUISconi)
+    End Function
+
+    Public Shared Sub Aktion(ByVal Fenster As GUIWindow, ByVal Art As Action.ActionType)
+        Fenster.OnAction(New Action(Art))
+    End Sub
+
+    Public Shared Function Eintraege(ByVal Fenster As GUIWindow, ByVal ID As Integer) As String()
+        Return DirectCast(Fenster.Steuerelement(ID), GUIListControl).Eintraege.Select(Function(e) e.Label).ToArray()
+    End Function
 End Class

@@ -1,0 +1,8 @@
+-- The start's own rows (not part of the plug-in): three actors, one dimmable, one with a picture file
+-- that exists, and the sending program's stand-in. Run on daten/SconiPlugin.mdb from the repository root.
+ATTACH 'daten/SconiPlugin_local.mdb' AS lokal;
+UPDATE tbl_Einstellungen SET Wert = 'stubs/Programme/sconisender' WHERE ID = 2;
+INSERT INTO tbl_Aktoren VALUES
+  (1, 'Stehlampe', 2, 4, 'Stehlampe neben dem Sofa', 'A1ein', 'A1aus', 'A1dimm', TRUE, 3, 'stubs/Startdaten/Stehlampe.png', 'Wohnzimmer'),
+  (2, 'Radio', 1, 9, 'Radio auf dem Küchenregal', 'B2ein', 'B2aus', '', FALSE, 1, '', 'Küche'),
+  (3, 'Heizung', 3, 6, 'Heizung unter dem Fenster', 'C3ein', 'C3aus', '', FALSE, 1, 'fehlt.png', 'Nicht zugeordnet');
