@@ -59,7 +59,7 @@ Module Bedingungen
                 Dim isSunAlwaysDown As Boolean = False
                 sun.CalculateSunRiseSetTimes(latitude, longitude, Now.Date, riseTime, setTime, isSunAlwaysUp, isSunAlwaysDown)
                 myLog(Now.Date & " : Aufgang: " & riseTime.ToString & " ### Untergang: " & setTime.ToString)
-                If Now < riseTime And Now > setTime Then
+                If Now < riseTime Or Now > setTime Then
                     Return False
                 Else
                     Return True
@@ -117,6 +117,8 @@ Module Bedingungen
                 Dim date2 As Date = CType(dbBedBetweenTime.DatenausgabeAsString("Bed_Text2", i), Date)
                 If Now.ToShortTimeString > date1 And Now.ToShortTimeString < date2 Then
                     Return True
+                Else
+                    Return False
                 End If
 
             End If

@@ -88,7 +88,8 @@ Module Parameter
         Dim Data() As Byte = New [Byte](1024) {}
         Dim j As Integer = 0
 
-        udpClient.Connect("255.255.255.255", 12287)
+        Dim Broadcast As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=5", 0, True)
+        udpClient.Connect(Broadcast.DatenausgabeAsString(0, 0), 12287)
 
         udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, 0)
 

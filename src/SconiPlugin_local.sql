@@ -1,8 +1,8 @@
 -- Lokale Datenbank SconiPlugin_local.mdb (eine SQLite-Datei): Tabellen und Spalten, die das Plug-in liest.
 -- tbl_Einstellungen: 1 "True" wenn dieser Rechner der Server ist, 2 Name des Servers, 3 MAC des Servers,
--- 4 TCP-Port des Servers, 6 "True" um den Server zu wecken, 7 Breitengrad, 8 Längengrad
+-- 4 TCP-Port des Servers, 5 Broadcast-Adresse für Wake-on-LAN, 6 "True" um den Server zu wecken, 7 Breitengrad, 8 Längengrad
 CREATE TABLE tbl_Einstellungen (ID INTEGER PRIMARY KEY, Wert TEXT);
-INSERT INTO tbl_Einstellungen VALUES (1, 'True'), (2, 'localhost'), (3, '000000000000'), (4, '8000'), (6, 'True'), (7, '52'), (8, '13');
+INSERT INTO tbl_Einstellungen VALUES (1, 'True'), (2, 'localhost'), (3, '000000000000'), (4, '8000'), (5, '255.255.255.255'), (6, 'True'), (7, '52'), (8, '13');
 
 -- Bedingungsart: 1 Sonnenzeiten, 2 Datei existiert, 3 zwischen zwei Zeiten, 4 Prozess läuft
 CREATE TABLE tbl_Bedingungen (ID INTEGER PRIMARY KEY, AktionID INTEGER, Aktive BOOLEAN, Bedingungsart INTEGER, Bed_Text1 TEXT, Bed_Text2 TEXT);

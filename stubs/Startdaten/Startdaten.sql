@@ -6,3 +6,6 @@ INSERT INTO tbl_Aktoren VALUES
   (1, 'Stehlampe', 2, 4, 'Stehlampe neben dem Sofa', 'A1ein', 'A1aus', 'A1dimm', TRUE, 3, 'stubs/Startdaten/Stehlampe.png', 'Wohnzimmer'),
   (2, 'Radio', 1, 9, 'Radio auf dem Küchenregal', 'B2ein', 'B2aus', '', FALSE, 1, '', 'Küche'),
   (3, 'Heizung', 3, 6, 'Heizung unter dem Fenster', 'C3ein', 'C3aus', '', FALSE, 1, 'fehlt.png', 'Nicht zugeordnet');
+UPDATE lokal.tbl_Einstellungen SET Wert = '127.0.0.1' WHERE ID IN (2, 5);
+-- Window 6, one of the host's own: entering it switches the radio on, leaving it switches it off.
+INSERT INTO lokal.tbl_MPActions VALUES (1, 6, 'Musik', 'Radio', 'Radio', 2, 2, 1, 'B2ein', 'B2aus');
