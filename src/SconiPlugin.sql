@@ -8,4 +8,9 @@ CREATE TABLE tbl_Aktoren (ID INTEGER PRIMARY KEY, Aktorenname TEXT, Priorität I
   Aktorbeschreibung TEXT, CodeOn TEXT, CodeOff TEXT, CodeDimm TEXT, Dimmbar BOOLEAN, DimmAnzahl INTEGER, Aktorbild TEXT, Raum TEXT);
 
 CREATE TABLE tbl_Ambiente (ID INTEGER PRIMARY KEY, Ambientename TEXT);
-CREATE TABLE tbl_AmbAktionen (ID INTEGER PRIMARY KEY, AmbienteID INTEGER, AmbAction TEXT);
+-- AktionsArt: 1 Programmdatei starten, 2 Sconi-Signal, 3 Pause, 4 Fernbedienungs-Emulation; ProgressTick: Wartezeit danach in ms
+CREATE TABLE tbl_AmbAktionen (ID INTEGER PRIMARY KEY, AmbienteID INTEGER, AmbAction TEXT, AktionsArt INTEGER, ProgressTick INTEGER);
+
+-- Die Spalten folgen den Eigenschaften von TimeWatch.
+CREATE TABLE tbl_Timer (ID INTEGER PRIMARY KEY, StartTime DATETIME, EndTime DATETIME, StartSignal TEXT, StartSignalAnz INTEGER,
+  EndSignal TEXT, EndSignalAnz INTEGER, Repeat BOOLEAN);

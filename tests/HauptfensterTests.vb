@@ -41,8 +41,7 @@ Public Class HauptfensterTests
         Assert.Equal("Zum Steuern der Wohnung per Sconi", Plugin.Description())
         ' Ein eigener Editor vorn im PATH, der erst nach einer Pause eine Marke schreibt.
         Dim Marke As String = Path.Combine(u.Ordner, "editor-lief")
-        File.WriteAllText(Path.Combine(u.Ordner, "notepad.exe"), "#!/bin/sh" & vbLf & "sleep 0.3; touch " & Marke & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(u.Ordner, "notepad.exe")).WaitForExit()
+        Umgebung.Skript(Path.Combine(u.Ordner, "notepad.exe"), "sleep 0.3; touch " & Marke)
         Environment.SetEnvironmentVariable("PATH", u.Ordner & ":" & Environment.GetEnvironmentVariable("PATH"))
         Plugin.ShowPlugin()
         Assert.True(File.Exists(Marke))

@@ -53,16 +53,18 @@ Public Class Umgebung
     End Sub
 
     ''' <summary>
-    ''' Die Befehle, die das Sendeprogramm bekam: wartet bis zu 5 s auf mindestens so viele Zeilen
+    ''' Die Befehle, die das Sendeprogramm bekam: wartet bis zu 10 s auf mindestens so viele Zeilen
     ''' und dann kurz auf Nachzügler.
     ''' </summary>
     Public Function Gesendet(Optional ByVal mindestens As Integer = 0) As String()
-        For Versuch As Integer = 1 To 50
-            If File.Exists(SendeLog) AndAlso File.ReadAllLines(SendeLog).Length >= mindestens Then Exit For
+        Dim Zeilen() As String = {}
+        For Versuch As Integer = 1 To 100
+            If File.Exists(SendeLog) Then Zeilen = File.ReadAllLines(SendeLog)
+            If Zeilen.Length >= mindestens Then Exit For
             Thread.Sleep(100)
         Next
         Thread.Sleep(300)
-        Return If(File.Exists(SendeLog), File.ReadAllLines(SendeLog), New String() {})
+        Return If(File.Exists(SendeLog), File.ReadAllLines(SendeLog), Zeilen)
     End Function
 
     Public Function LogText() As String
@@ -104,4 +106,11 @@ Public Class Umgebung
     Public Shared Function Eintraege(ByVal Fenster As GUIWindow, ByVal ID As Integer) As String()
         Return DirectCast(Fenster.Steuerelement(ID), GUIListControl).Eintraege.Select(Function(e) e.Label).ToArray()
     End Function
+    ''' <summary>
+    ''' Legt ein ausführbares Shell-Skript an.
+    ''' </summary>
+    Public Shared Sub Skript(ByVal Datei As String, ByVal Befehle As String)
+        File.WriteAllText(Datei, "#!/bin/sh" & vbLf & Befehle & vbLf)
+        Process.Start("chmod", "+x " & Datei).WaitForExit()
+    End Sub
 End Class

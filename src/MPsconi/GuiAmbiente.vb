@@ -30,10 +30,7 @@ Public Class GuiAmbiente
 
             If Me.List_Ambiente.Focus = True Then
                 List_Ambiente_Aktions.Clear()
-                ' Single quotes are doubled to keep a scene name inside the SQL literal. Only the
-                ' first matching row's ID is used.
-                Dim AmbientenID As New myDB("SELECT * FROM tbl_Ambiente WHERE Ambientename = '" & Replace(List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "'", "''") & "'", 0, False)
-                Dim AmbAktions As New myDB("SELECT * FROM tbl_AmbAktionen WHERE AmbienteID=" & Convert.ToInt32(AmbientenID.DatenausgabeAsString("ID", 0)), 0, False)
+                Dim AmbAktions As myDB = AmbienteAktionen()
 
                 For i As Integer = 0 To AmbAktions.Dcount - 1
                     Me.List_Ambiente_Aktions.Add(New MediaPortal.GUI.Library.GUIListItem(AmbAktions.DatenausgabeAsString("AmbAction", i)))
@@ -48,7 +45,29 @@ Public Class GuiAmbiente
     End Sub
 
 
+    ''' <summary>
+    ''' Die Aktionen des gewählten Ambientes aus tbl_AmbAktionen.
+    ''' </summary>
+    Private Function AmbienteAktionen() As myDB
+        ' Single quotes are doubled to keep a scene name inside the SQL literal. Only the
+        ' first matching row's ID is used.
+        Dim AmbientenID As New myDB("SELECT * FROM tbl_Ambiente WHERE Ambientename = '" & Replace(List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "'", "''") & "'", 0, False)
+        Return New myDB("SELECT * FROM tbl_AmbAktionen WHERE AmbienteID=" & Convert.ToInt32(AmbientenID.DatenausgabeAsString("ID", 0)), 0, False)
+    End Function
+
+    ''' <summary>
+    ''' Auswahl eines Ambientes führt seine Aktionen der Reihe nach aus.
+    ''' </summary>
     Protected Overrides Sub OnClicked(ByVal controlId As Integer, ByVal control As MediaPortal.GUI.Library.GUIControl, ByVal actionType As MediaPortal.GUI.Library.Action.ActionType)
+        If control Is List_Ambiente Then
+            Dim AmbAktions As myDB = AmbienteAktionen()
+            Dim Aktionen As New List(Of AmbAction)
+            For i As Integer = 0 To AmbAktions.Dcount - 1
+                Aktionen.Add(New AmbAction(AmbAktions.DatenausgabeAsString("AmbAction", i), CInt(AmbAktions.DatenausgabeAsString("AktionsArt", i)), CInt(AmbAktions.DatenausgabeAsString("ProgressTick", i))))
+            Next
+            Dim Ambiente As New clsAmbiente(Aktionen, List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "")
+            Ambiente.StartAmbienteAction()
+        End If
         MyBase.OnClicked(controlId, control, actionType)
     End Sub
     Private Sub LoadAmbienteFromDB()
