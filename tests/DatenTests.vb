@@ -33,6 +33,20 @@ Public Class DatenTests
         Assert.Contains("Fehler beim laden der Daten", u.LogText())
     End Sub
 
+    <Fact> Public Sub MyLogSchreibtInsLogUndZeigtFehlerImDialog()
+        Dim u As New Umgebung
+        Dim Dialog As String = Umgebung.Konsole(Sub()
+                                                    Parameter.myLog("nur im Log", 0)
+                                                    Parameter.myLog("auch im Dialog", 1)
+                                                    Parameter.myLog("nirgends", 2)
+                                                End Sub)
+        Assert.Contains(":: SconiPlugin :: Info: nur im Log", u.LogText())
+        Assert.Contains(":: SconiPlugin :: Fehler: auch im Dialog", u.LogText())
+        Assert.DoesNotContain("nirgends", u.LogText())
+        Assert.Contains("[Dialog] auch im Dialog", Dialog)
+        Assert.DoesNotContain("nur im Log", Dialog)
+    End Sub
+
     <Fact> Public Sub TranslateDeutschEnglischZeilenumbruchUndFehler()
         Dim u As New Umgebung
         u.Sql(True, "UPDATE tbl_Translate SET German='erste#zweite' WHERE ID=0")

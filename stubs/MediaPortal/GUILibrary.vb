@@ -52,7 +52,7 @@ Namespace MediaPortal.GUI.Library
         ''' Die Steuerelemente aus der zuletzt geladenen Skin-Datei, in ihrer Reihenfolge.
         ''' </summary>
         Public ReadOnly Steuerelemente As New List(Of GUIControl)
-        Public Standardsteuerelement As Integer = -1
+        Private Standardsteuerelement As Integer = -1
         Friend FokusID As Integer = -1
         Private SkinDatei As String
 
