@@ -3,7 +3,7 @@
 # the host stand-in with the plug-in, reading the host's commands from the terminal.
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build -v q -nologo MPSconi.sln | grep -E ' error |rror\(s\)' || true
+dotnet build -v q -nologo MPSconi.sln | tail -n 3
 rm -rf daten && mkdir daten
 sqlite3 daten/SconiPlugin.mdb < src/SconiPlugin.sql
 sqlite3 daten/SconiPlugin_local.mdb < src/SconiPlugin_local.sql
