@@ -20,8 +20,7 @@ Module Parameter
     Private AltID As Integer = 0
 
     ''' <summary>
-    ''' Names are compared case-insensitively. With no match the result is 0, the same as a match on
-    ''' the first entry.
+    ''' Names are compared case-insensitively. With no match the result is -1.
     ''' </summary>
     Friend Function FindAktorItem(ByVal Aktorenname As String) As Integer
         For i As Long = 0 To Aktoren.Count - 1
@@ -29,23 +28,25 @@ Module Parameter
                 Return i
             End If
         Next
-
+        Return -1
     End Function
 
 
     Public Function DBPfad_local() As String
         Dim regKey As Microsoft.Win32.RegistryKey
-        ' The key is opened under HKLM with write access. If the value is missing, the text Error
+        ' The key is opened under HKLM for reading. If the value is missing, the text Error
         ' becomes the folder part of the returned path.
-        regKey = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi", True)
+        regKey = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi")
         myLog("Pfad: " & regKey.GetValue("ConfigSconi", "Error"))
-        Return regKey.GetValue("ConfigSconi", "Error") & "\SconiPlugin_local.mdb"
+        DBPfad_local = regKey.GetValue("ConfigSconi", "Error") & "\SconiPlugin_local.mdb"
+        regKey.Close()
     End Function
     Public Function DBPfad() As String
         Dim regKey As Microsoft.Win32.RegistryKey
-        regKey = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi-DBPfad", True)
+        regKey = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi-DBPfad")
         myLog("Pfad ServerDB: " & regKey.GetValue("ConfigSconi", "Error"))
-        Return regKey.GetValue("ConfigSconi", "Error") & "\SconiPlugin.mdb"
+        DBPfad = regKey.GetValue("ConfigSconi", "Error") & "\SconiPlugin.mdb"
+        regKey.Close()
     End Function
     Public Function ResizeImage(ByVal img As Image, ByVal MaxX As Integer, ByVal MaxY As Integer) As Image
         If img Is Nothing Then Return Nothing
@@ -91,7 +92,7 @@ Module Parameter
         Dim Broadcast As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=5", 0, True)
         udpClient.Connect(Broadcast.DatenausgabeAsString(0, 0), 12287)
 
-        udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, 0)
+        udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, 1)
 
         For n = 0 To 5
             i = i + 1
@@ -113,6 +114,7 @@ Module Parameter
         myLog("MagikPaket wird an MAC-Adresse " & MACAddress & " gesendet...")
 
         udpClient.Send(Data, 1024)
+        udpClient.Close()
         myLog("Das Magicpaket wurde an den Server gesendet gesendet warte bis Server bereit...")
         myLog("Versuche Server zu erreichen...")
 

@@ -15,9 +15,10 @@ Public Class SendSconi
         Try
             Dim strPath As String = ""
             Dim Reg As RegistryKey
-            Reg = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi", True)
+            Reg = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi")
             myLog("Pfad: " & (Reg.GetValue("ConfigSconi", "Error")))
             strPath = (Reg.GetValue("ConfigSconi", "Error")) & "/configsconi.exe"
+            Reg.Close()
 
             Dim db_ServerClient As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", 0, True)
             Dim db_servername As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=2", 0, True)
@@ -115,6 +116,7 @@ Public Class SendSconi
                     Else
                         myLog("Serverrückmeldung: " & returndata)
                     End If
+                    client.Close()
                 ElseIf Not netStream.CanRead Then
                     client.Close()
                 ElseIf Not netStream.CanWrite Then
