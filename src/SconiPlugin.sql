@@ -1,7 +1,7 @@
 -- Server-Datenbank SconiPlugin.mdb (eine SQLite-Datei): Tabellen und Spalten, die das Plug-in liest.
 -- tbl_Einstellungen: 1 Bild für Aktoren ohne Bild, 2 Pfad des Sendeprogramms, 4 Sortierung der Aktoren (0-5), 9 Sprache
 CREATE TABLE tbl_Einstellungen (ID INTEGER PRIMARY KEY, Wert TEXT);
-INSERT INTO tbl_Einstellungen VALUES (1, 'nopic.png'), (2, 'SconiCenter.exe'), (4, '0'), (9, 'German');
+INSERT INTO tbl_Einstellungen VALUES (1, 'nopic.png'), (2, 'SconiCenter.exe'), (4, '1'), (9, 'German');
 
 -- Die Spalten 0-11 in der Reihenfolge, in der GUISconi.FülleAktorenListe sie liest.
 CREATE TABLE tbl_Aktoren (ID INTEGER PRIMARY KEY, Aktorenname TEXT, Priorität INTEGER, Entfernung INTEGER,

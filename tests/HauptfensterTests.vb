@@ -15,7 +15,7 @@ Public Class HauptfensterTests
         u.Sql(False, "INSERT INTO tbl_Aktoren VALUES (1, 'Lampe', 1, 7, 'Lampe am Sofa', 'L1ein', 'L1aus', 'L1dimm', TRUE, 3, @p0, 'Wohnzimmer'), " &
               "(2, 'Heizung', 3, 2, 'Heizung im Bad', 'H2ein', 'H2aus', '', FALSE, 1, @p1, 'Bad'), (3, 'Beamer', 2, 5, 'Beamer an der Decke', 'B3ein', 'B3aus', '', FALSE, 1, @p0, 'Kino')",
               Bild, Path.Combine(u.Ordner, "fehlt.png"))
-        u.Sql(False, "UPDATE tbl_Einstellungen SET Wert='2' WHERE ID=4")
+        u.Sql(False, "UPDATE tbl_Einstellungen SET Wert='3' WHERE ID=4")
     End Sub
 
     Private Function Oeffnen() As GUIWindow
@@ -50,6 +50,8 @@ Public Class HauptfensterTests
     <Fact> Public Sub OeffnenZeigtAktorenInGespeicherterSortierungMitDetails()
         Dim Fenster As GUIWindow = Oeffnen()
         Assert.Equal({"Lampe", "Beamer", "Heizung"}, Umgebung.Eintraege(Fenster, 4))
+        Assert.Equal(2, Parameter.FindAktorItem("heizung"))
+        Assert.Equal(-1, Parameter.FindAktorItem("Sofa"))
         Assert.Equal("Lampe am Sofa", Eigenschaft("#description"))
         Assert.Equal("Priorität des Aktors: 1", Eigenschaft("#Priority"))
         Assert.Equal("Der Aktor ist 7 Meter vom Sender entfernt.", Eigenschaft("#Entfernung"))
@@ -60,8 +62,18 @@ Public Class HauptfensterTests
         Assert.Equal(Bild, Datei(Fenster, 51))
         Dim Sortierung As GUISortButtonControl = DirectCast(Fenster.Steuerelement(31), GUISortButtonControl)
         Assert.Equal({"Name", "Priorität", "Entfernung "}, Sortierung.SubItems)
+        ' Code 3: Priorität aufsteigend, wie die Liste.
         Assert.Equal(1, Sortierung.SelectedItem)
-        Assert.False(Sortierung.IsAscending)
+        Assert.True(Sortierung.IsAscending)
+    End Sub
+
+    <Fact> Public Sub LeereAktorentabelleZeigtEineLeereListe()
+        u.Sql(False, "DELETE FROM tbl_Aktoren")
+        Dim Fenster As GUIWindow = Oeffnen()
+        Umgebung.Aktion(Fenster, Runter)
+        Umgebung.Aktion(Fenster, Auswahl)
+        Assert.Empty(Umgebung.Eintraege(Fenster, 4))
+        Assert.False(Fenster.Steuerelement(21).Visible)
     End Sub
 
     <Fact> Public Sub BlaetternZeigtDenGewaehltenAktorUndOhneBildDasErsatzbild()
@@ -110,11 +122,11 @@ Public Class HauptfensterTests
         Dim Fenster As GUIWindow = Oeffnen()
         GUIControl.FocusControl(5260, 31)
         Umgebung.Aktion(Fenster, Auswahl)
-        Assert.Equal("4", New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0).DatenausgabeAsString(0, 0))
+        Assert.Equal("5", New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0).DatenausgabeAsString(0, 0))
         Assert.Equal({"Heizung", "Beamer", "Lampe"}, Umgebung.Eintraege(Fenster, 4))
-        ' Nach dem letzten Eintrag zurück zum ersten, Richtung gewechselt: Code 1, Name absteigend.
+        ' Nach dem letzten Eintrag zurück zum ersten, Richtung gewechselt: Code 0, Name absteigend.
         Umgebung.Aktion(Fenster, Auswahl)
-        Assert.Equal("1", New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0).DatenausgabeAsString(0, 0))
+        Assert.Equal("0", New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0).DatenausgabeAsString(0, 0))
         Assert.Equal({"Lampe", "Heizung", "Beamer"}, Umgebung.Eintraege(Fenster, 4))
     End Sub
 

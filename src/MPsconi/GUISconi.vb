@@ -197,21 +197,21 @@ Public Class GUISconi
         Dim DB_Sort As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0, False)
         Parameter.myLog("Sortierung: " & DB_Sort.DatenausgabeAsString(0, 0), 0)
 
-        ' Codes 0 to 5 map to name, priority or distance, with odd codes adding DESC. Any other
-        ' stored value leaves Sort empty.
+        ' Codes 0 to 5 map to name, priority or distance, with even codes adding DESC, as the
+        ' sort button shows them. Any other stored value leaves Sort empty.
         Select Case DB_Sort.DatenausgabeAsString(0, 0)
             Case "0"
-                Sort = "Aktorenname"
-            Case "1"
                 Sort = "Aktorenname DESC"
+            Case "1"
+                Sort = "Aktorenname"
             Case "2"
-                Sort = "Priorität"
-            Case "3"
                 Sort = "Priorität DESC"
+            Case "3"
+                Sort = "Priorität"
             Case "4"
-                Sort = "Entfernung"
-            Case "5"
                 Sort = "Entfernung DESC"
+            Case "5"
+                Sort = "Entfernung"
         End Select
         Parameter.myLog("Es wird nach '" & Sort & "' sortiert!", 0)
 
@@ -310,17 +310,17 @@ Public Class GUISconi
         ' This repeats the mapping in Load_MainWindow, so both must change together.
         Select Case DB_Sort.DatenausgabeAsString(0, 0)
             Case "0"
-                Sort = "Aktorenname"
-            Case "1"
                 Sort = "Aktorenname DESC"
+            Case "1"
+                Sort = "Aktorenname"
             Case "2"
-                Sort = "Priorität"
-            Case "3"
                 Sort = "Priorität DESC"
+            Case "3"
+                Sort = "Priorität"
             Case "4"
-                Sort = "Entfernung"
-            Case "5"
                 Sort = "Entfernung DESC"
+            Case "5"
+                Sort = "Entfernung"
         End Select
         Parameter.myLog("Es wird nach '" & Sort & "' sortiert!", 0)
 
@@ -333,6 +333,7 @@ Public Class GUISconi
     ''' Parameter.Aktoren matching the list order.
     ''' </summary>
     Private Sub Aktorenliste_SelectedItem()
+        If Parameter.Aktoren.Count = 0 Then Exit Sub
         AktorBild.FlipY = True
         AktorBild.DiffuseFileName = "Thumb_Mask.png"
         AktorBild.KeepAspectRatio = True
@@ -347,9 +348,9 @@ Public Class GUISconi
         GUIPropertyManager.SetProperty("#description", Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Aktorbeschreibung)
         GUIPropertyManager.SetProperty("#Priority", "Priorität des Aktors: " & (Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Priority).ToString)
         GUIPropertyManager.SetProperty("#Entfernung", "Der Aktor ist " & Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Entfernung.ToString & " Meter vom Sender entfernt.")
-        ' This compares the device's own room field. The "N/A" written in FülleAktorenListe goes
-        ' only into the list label.
-        If Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).AktorRaum = "N/A" Then
+        ' This compares the device's own room field with the marker that FülleAktorenListe shows
+        ' as "N/A" in the list label.
+        If Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).AktorRaum = "Nicht zugeordnet" Then
             GUIPropertyManager.SetProperty("#inRoom", "Aktor ist keinem Raum zugeordnet.")
         Else
             GUIPropertyManager.SetProperty("#inRoom", "Aktor ist in Raum: " & Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).AktorRaum)
@@ -385,11 +386,12 @@ Public Class GUISconi
         AktorBild1.Zoom = False
         AktorBild1.Centered = True
 
-        ' Item(0) assumes the device table yielded at least one row.
+        ' An empty device table leaves the details empty.
+        If Parameter.Aktoren.Count = 0 Then Exit Sub
         GUIPropertyManager.SetProperty("#description", Parameter.Aktoren.Item(0).Aktorbeschreibung)
         GUIPropertyManager.SetProperty("#Priority", "Priorität des Aktors: " & (Parameter.Aktoren.Item(0).Priority).ToString)
         GUIPropertyManager.SetProperty("#Entfernung", "Der Aktor ist " & Parameter.Aktoren.Item(0).Entfernung.ToString & " Meter vom Sender entfernt.")
-        If Parameter.Aktoren.Item(0).AktorRaum = "N/A" Then
+        If Parameter.Aktoren.Item(0).AktorRaum = "Nicht zugeordnet" Then
             GUIPropertyManager.SetProperty("#inRoom", "Aktor ist keinem Raum zugeordnet.")
         Else
             GUIPropertyManager.SetProperty("#inRoom", "Aktor ist in Raum: " & Parameter.Aktoren.Item(0).AktorRaum)
@@ -451,9 +453,8 @@ Public Class GUISconi
         Log.Info("||SconiPlugin||: Bildeigenschaften werden zugewiesen und Platzhalterbild wird geladen.")
         AktorBild.FlipY = True
         AktorBild.DiffuseFileName = "Thumb_Mask.png"
-        ' This indexes the list with the current selection, so the query must have returned at
-        ' least one device.
-        AktorBild.FileName = Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Aktorbild
+        ' This indexes the list with the current selection when the query returned a device.
+        If Parameter.Aktoren.Count > 0 Then AktorBild.FileName = Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Aktorbild
         AktorBild.KeepAspectRatio = True
         AktorBild.Zoom = False
         AktorBild.Centered = True
@@ -461,6 +462,7 @@ Public Class GUISconi
     End Sub
 
     Private Sub ListeKlick()
+        If Parameter.Aktoren.Count = 0 Then Exit Sub
         If Parameter.Aktoren.Item(ListeAktoren.SelectedListItemIndex).Dimmbar = True Then
             ImageDimmbar2.Visible = True
             ImageNotDimmbar2.Visible = False
