@@ -19,7 +19,7 @@ Public Class TimeWatch
     ''' <summary>
     ''' Startzeit
     ''' </summary>
-    Private _StartTime As Date = Now.ToLongTimeString
+    Private _StartTime As Date = Now
     ''' <summary>
     ''' Eigenschaft für Get/Set für Startzeit
     ''' </summary>
@@ -34,7 +34,7 @@ Public Class TimeWatch
     ''' <summary>
     ''' Endzeit
     ''' </summary>
-    Private _EndTime As Date = DateAdd(DateInterval.Minute, 10, Now).ToLongTimeString
+    Private _EndTime As Date = DateAdd(DateInterval.Minute, 10, Now)
     ''' <summary>
     ''' Enthält Get/Set-Eigenschaft für Endzeit
     ''' </summary>
@@ -180,6 +180,10 @@ Public Class TimeWatch
     ''' Argumente für Events
     ''' </summary>
     Dim eTemp As TimeWatchEventArgs
+    ''' <summary>
+    ''' Ob das Startsignal dieses Laufs schon gesendet wurde
+    ''' </summary>
+    Private StartSignalGesendet As Boolean = False
 
     ''' <summary>
     ''' Default-New-Funktion
@@ -192,8 +196,10 @@ Public Class TimeWatch
     ''' </summary>
     ''' <param name="intDuration">Dauer</param>
     Sub New(ByVal intDuration As Integer, Optional ByVal TimerInterval As Integer = 1000)
-        ' StartTimer recomputes Duration from StartTime and EndTime, replacing this value.
+        ' StartTimer recomputes Duration from StartTime and EndTime, so EndTime lies intDuration
+        ' seconds after StartTime.
         Duration = intDuration
+        EndTime = DateAdd(DateInterval.Second, intDuration, StartTime)
         TickInterval = TimerInterval
     End Sub
 
@@ -237,8 +243,8 @@ Public Class TimeWatch
     ''' Starten des Timers
     ''' </summary>
     Public Sub StartTimer()
-        ' This thread runs StartInBackground once, immediately after the start signal. Later runs
-        ' come from the timer ticks.
+        ' This thread runs StartInBackground once, at the end of StartTimer. Later runs come from the
+        ' timer ticks.
         Dim myWatchThread As New System.Threading.Thread(AddressOf StartInBackground)
 
         WatchTimer = New System.Timers.Timer
@@ -303,14 +309,18 @@ Public Class TimeWatch
 
         eTemp.Repeat = Repeat
 
-        eTemp.Message = Translate.c(254) + " " + eTemp.TimerID.ToString + ": " + eTemp.StartSignal
-        RaiseEvent TimeWatchMessageChanged(Me, eTemp)
+        ' A start time still ahead leaves the start signal to the first run that reaches it.
+        StartSignalGesendet = StartTime < Now
+        If StartSignalGesendet Then
+            eTemp.Message = Translate.c(254) + " " + eTemp.TimerID.ToString + ": " + eTemp.StartSignal
+            RaiseEvent TimeWatchMessageChanged(Me, eTemp)
 
-        ' Only the constructor call matters here; the object is not kept. The start signal goes
-        ' out before TimeWatchStartSignalSend is raised.
-        Dim Test As New SendSconi(StartSignal, StartSignalAnz)
+            ' Only the constructor call matters here; the object is not kept. The start signal goes
+            ' out before TimeWatchStartSignalSend is raised.
+            Dim Test As New SendSconi(StartSignal, StartSignalAnz)
 
-        RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
+            RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
+        End If
         eTemp.Message = "Timer " + eTemp.TimerID.ToString + " " + Translate.c(255) + " " + Now.ToLongTimeString + ", " + Translate.c(256) + " " + CStr(eTemp.Duration) + " " + Translate.c(145)
         RaiseEvent TimeWatchStart(Me, eTemp)
         RaiseEvent TimeWatchMessageChanged(Me, eTemp)
@@ -340,6 +350,13 @@ Public Class TimeWatch
             ' Until StartTime is reached, only progress events are raised and no signal is sent.
             If StartTime < Now Then
                 eTemp.TimerID = TimerID
+                If Not StartSignalGesendet Then
+                    StartSignalGesendet = True
+                    eTemp.Message = Translate.c(254) + " " + eTemp.TimerID.ToString + ": " + eTemp.StartSignal
+                    RaiseEvent TimeWatchMessageChanged(Me, eTemp)
+                    Dim Start As New SendSconi(StartSignal, StartSignalAnz)
+                    RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
+                End If
                 eTemp.ActualProgress = CType(100 * DateDiff(DateInterval.Second, StartTime, Now), Double) / CType(GetDurationInSeconds(StartTime, EndTime), Double)
                 eTemp.Duration = Duration
 

@@ -6,8 +6,7 @@ Imports System.IO
 Public Class clsAmbiente
     Private AmbList As List(Of AmbAction) = New List(Of AmbAction)
     ''' <summary>
-    ''' StartAmbienteAction adds every ProgressTick to this base of 100. The field is only ever
-    ''' added to in this class and never reset.
+    ''' StartAmbienteAction adds every ProgressTick to this base of 100, anew on each run.
     ''' </summary>
     Private MaxProgress As Integer = 100
     ''' <summary>
@@ -41,6 +40,8 @@ Public Class clsAmbiente
 
     Public Sub New(_strName As String, _strBeschreibung As String)
         Me.AmbList.Clear()
+        Me.AmbienteName = _strName
+        Me.AmbienteBeschreibung = _strBeschreibung
 
     End Sub
 #End Region 'Konstruktoren
@@ -117,8 +118,8 @@ Public Class clsAmbiente
         RaiseEvent AmbienteStart(Me, evtAmb)
         Parameter.myLog("Erfolgreich", 0)
         Parameter.myLog("Definiere die PauseZeiten für die einzelnen Aktionen...", 0)
-        ' Example: two actions with the default tick of 300 give 100 + 300 + 300 = 700 on a first
-        ' run.
+        ' Example: two actions with the default tick of 300 give 100 + 300 + 300 = 700.
+        Me.MaxProgress = 100
         For Each Aktion As AmbAction In Me.AmbList
             Me.MaxProgress += Aktion.ProgressTick
         Next
@@ -152,7 +153,7 @@ Public Class clsAmbiente
                     Dim appCmd As New Process
                     ' Only an existing file is started. A missing one is logged and the scene goes
                     ' on.
-                    If File.Exists(Aktion.AktionsName) Then Process.Start(Aktion.AktionsName) Else Parameter.myLog("Die Datei in der Aktion existiert nicht!!! Datei: " & Aktion.AktionsName, 0)
+                    If File.Exists(Aktion.AktionsName) Then Process.Start(Aktion.AktionsName)?.Dispose() Else Parameter.myLog("Die Datei in der Aktion existiert nicht!!! Datei: " & Aktion.AktionsName, 0)
                     appCmd.Dispose()
                 ' Pause does nothing here. Its wait is the tick loop below, as for every other
                 ' action.

@@ -36,18 +36,20 @@ Public Class AmbienteUndTimerTests
     End Sub
 
     <Fact> Public Sub AmbienteMeldetStartFortschrittUndEndeUndLaesstSichAbbrechen()
-        Dim Ambiente As New clsAmbiente(New List(Of AmbAction) From {New AmbAction("E1", AmbAction.ArtOfAction.SendSconi, 200), New AmbAction("E2", AmbAction.ArtOfAction.SendSconi, 200)}, "Test", "")
+        Dim Ambiente As New clsAmbiente("Test", "")
+        Ambiente.AddAmbienteAction(New AmbAction("E1", AmbAction.ArtOfAction.SendSconi, 200))
+        Ambiente.AddAmbienteAction(New AmbAction("E2", AmbAction.ArtOfAction.SendSconi, 200))
         Dim Ereignisse As New List(Of String)
         AddHandler Ambiente.AmbienteStart, Sub(s, e) Ereignisse.Add("Start")
         AddHandler Ambiente.UpdateProgress, Sub(s, e) Ereignisse.Add(e.ActualProgress & "/" & e.MaxProgress)
         AddHandler Ambiente.AmbienteFinish, Sub(s, e) Ereignisse.Add("Ende " & e.ActAmbienteName)
         Ambiente.StartAmbienteAction()
         Assert.Equal({"Start", "100/500", "200/500", "300/500", "400/500", "500/500", "Ende Test"}, Ereignisse)
-        ' Abbruch beim ersten Fortschritt: keine weitere Aktion, kein Ende.
+        ' Abbruch beim ersten Fortschritt: keine weitere Aktion, kein Ende; das Maximum ist wieder 500.
         Ereignisse.Clear()
         AddHandler Ambiente.UpdateProgress, Sub(s, e) Ambiente.AbortAction = True
         Ambiente.StartAmbienteAction()
-        Assert.DoesNotContain("Ende Test", Ereignisse)
+        Assert.Equal({"Start", "100/500"}, Ereignisse)
         Assert.Equal({"E1", "E1", "E2"}, u.Gesendet(3).OrderBy(Function(z) z))
     End Sub
 
@@ -72,6 +74,19 @@ Public Class AmbienteUndTimerTests
         Assert.Equal(7, Parameter.RunningTimer.Last().TimerID)
         Threading.Thread.Sleep(200)
         Assert.StartsWith("Timer 7 beendet um", GUIPropertyManager.Eigenschaften("#Timer.Meldung"))
+    End Sub
+
+    <Fact> Public Sub TimerSendetDasStartsignalZurStartzeitUndEndetNachSeinerDauer()
+        ' Beginnt in drei Sekunden: bis dahin geht nichts hinaus.
+        Dim Spaeter As New TimeWatch(Now.AddSeconds(3), Now.AddSeconds(4), "V1an", "V1aus")
+        Spaeter.StartTimer()
+        Threading.Thread.Sleep(1000)
+        Assert.Empty(u.Gesendet())
+        Assert.Equal({"V1an", "V1aus"}, u.Gesendet(2))
+        ' Mit einer Dauer von zwei Sekunden: beginnt jetzt, endet danach.
+        Dim Dauer As New TimeWatch(2) With {.StartSignal = "D1an", .EndSignal = "D1aus"}
+        Dauer.StartTimer()
+        Assert.Equal({"V1an", "V1aus", "D1an", "D1aus"}, u.Gesendet(4))
     End Sub
 
     <Fact> Public Sub TimerMitWiederholungSendetImNeuenFensterGleicherLaengeErneut()

@@ -71,6 +71,7 @@ Public Class GuiAmbiente
         MyBase.OnClicked(controlId, control, actionType)
     End Sub
     Private Sub LoadAmbienteFromDB()
+        Me.List_Ambiente.Clear()
         Dim Ambiente As New myDB("SELECT * FROM tbl_Ambiente", 0, False)
         For i As Integer = 0 To Ambiente.Dcount - 1
             Me.List_Ambiente.Add(New MediaPortal.GUI.Library.GUIListItem(Ambiente.DatenausgabeAsString("Ambientename", i)))
