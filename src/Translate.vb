@@ -4,8 +4,8 @@ Module Translate
     Dim TranslationEng As ArrayList
     Public AktSprache As String
     ''' <summary>
-    ''' Loads both language lists; if reading the setting or the English rows fails, only the German
-    ''' list is loaded again.
+    ''' Loads both language lists and returns True; if reading the setting or the English rows fails,
+    ''' only the German list is loaded again and German becomes the language.
     ''' </summary>
     Public Function AktuelleSprache() As Boolean
         Dim Translation As New myDB("SELECT * FROM tbl_Translate", 0, True)
@@ -16,8 +16,10 @@ Module Translate
             Call myLog("Aktuelle Sprache ist " & AktSprache)
             TranslationGer = Translation.DatenArray("German")
             TranslationEng = Translation.DatenArray("English")
+            Return True
         Catch ex As Exception
             Call myLog(ex.ToString)
+            AktSprache = "German"
             TranslationGer = Translation.DatenArray("German")
         End Try
     End Function

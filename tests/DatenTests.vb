@@ -57,6 +57,10 @@ Public Class DatenTests
         u.Sql(False, "UPDATE tbl_Einstellungen SET Wert='English' WHERE ID=9")
         Translate.AktuelleSprache()
         Assert.Equal("Priority", Translate.c(22))
+        ' Ohne lesbare Spracheinstellung gilt Deutsch.
+        u.Sql(False, "DELETE FROM tbl_Einstellungen WHERE ID=9")
+        Translate.AktuelleSprache()
+        Assert.Equal("Priorität", Translate.c(22))
     End Sub
 
     <Fact> Public Sub SonnenzeitenBerlinZurSommersonnenwende()
