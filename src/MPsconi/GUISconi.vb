@@ -3,7 +3,6 @@ Imports MediaPortal.GUI.Bluray
 Imports MediaPortal.Player
 Imports MediaPortal.Dialogs
 Imports System.Data.OleDb
-Imports CoreAlgos.COM2
 Imports System.IO
 Imports System.Security
 Imports MediaPortal.Util
