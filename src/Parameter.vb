@@ -73,7 +73,7 @@ Module Parameter
                 Log.Debug(":: SconiPlugin :: Info: " & LogText)
             Case 1
                 Log.Error(":: SconiPlugin :: Fehler: " & LogText)
-                Dim dlg As GUIDialogOK = DirectCast(GUIWindowManager.GetWindow(2002), GUIDialogOK)
+                Dim dlg As GUIDialogOK = DirectCast(GUIWindowManager.GetWindow(GUIWindow.Window.WINDOW_DIALOG_OK), GUIDialogOK)
                 dlg.SetHeading("Error in SconiPlugin")
                 dlg.SetLine(1, "Error")
                 dlg.SetLine(2, LogText)

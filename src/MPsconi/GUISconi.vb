@@ -32,7 +32,7 @@ Public Class GUISconi
 #End Region
 
     ''' <summary>
-    ''' 5260 must match GetWindowId and the window ID used in the FocusControl calls.
+    ''' The ID of this window, for GetID, GetWindowId and the FocusControl calls.
     ''' </summary>
     Private WiD As Integer = 5260
     Public Sub New()
@@ -41,9 +41,8 @@ Public Class GUISconi
         AddHandler GUIWindowManager.OnActivateWindow, AddressOf MPWinChange
     End Sub
     Sub MPWinChange(ByVal WindowsID As Integer)
-        Dim NWID As Integer = WindowsID
         Parameter.myLog("Fensterwechsel, WindowsID: " & WindowsID.ToString, 0)
-        If Not Parameter.CheckWindows(NWID) Then
+        If Not Parameter.CheckWindows(WindowsID) Then
             Parameter.myLog("Timer für Fensterwechsel wurde aufgrund eines Fehlers beendet!!!!", 1)
         End If
     End Sub
@@ -66,7 +65,7 @@ Public Class GUISconi
         Return True
     End Function
     Public Function GetWindowId() As Integer Implements MediaPortal.GUI.Library.ISetupForm.GetWindowId
-        Return 5260
+        Return WiD
     End Function
     Public Function DefaultEnabled() As Boolean Implements MediaPortal.GUI.Library.ISetupForm.DefaultEnabled
         Return True
@@ -101,10 +100,8 @@ Public Class GUISconi
 
     Protected Overrides Sub OnPageLoad()
         MyBase.OnPageLoad()
-        Dim ID As Integer = GUIWindowManager.ActiveWindow
-        Select Case ID
-            ' The string literal is converted for comparison with the integer window ID.
-            Case "5260"
+        Select Case GUIWindowManager.ActiveWindow
+            Case WiD
                 Load_MainWindow()
             Case Else
                 MsgBox("Nein")
@@ -112,9 +109,8 @@ Public Class GUISconi
     End Sub 'OnPageLoad
     Protected Overrides Sub OnWindowLoaded()
         MyBase.OnWindowLoaded()
-        Dim ID As Integer = GUIWindowManager.ActiveWindow
-        Select Case ID
-            Case "5260"
+        Select Case GUIWindowManager.ActiveWindow
+            Case WiD
                 AktorenlisteWindowsLoaded()
         End Select
     End Sub
@@ -152,9 +148,8 @@ Public Class GUISconi
     ''' </summary>
     Public Overrides Sub OnAction(ByVal action As MediaPortal.GUI.Library.Action)
         MyBase.OnAction(action)
-        Dim ID As Integer = GUIWindowManager.ActiveWindow
-        Select Case ID
-            Case "5260"
+        Select Case GUIWindowManager.ActiveWindow
+            Case WiD
                 If action.wID = MediaPortal.GUI.Library.Action.ActionType.ACTION_SELECT_ITEM Then
                     Aktorenliste_SelectedItem()
                 End If
@@ -475,7 +470,7 @@ Public Class GUISconi
         ButtonRed.Visible = True
         ButtonGreen.Focus = True
         ' 21 is ButtonGreen's skin ID, so focus moves to the on button in this window.
-        GUIControl.FocusControl(5260, 21)
+        GUIControl.FocusControl(WiD, 21)
         ' The dim button is shown only for dimmable devices.
         ButtonYellow.Visible = Parameter.Aktoren(ListeAktoren.SelectedListItemIndex).Dimmbar
     End Sub
@@ -489,14 +484,14 @@ Public Class GUISconi
         ' Off and on send their code with a count of 1.
         Dim SconiC As SendSconi = New SendSconi(Parameter.Aktoren(ListeAktoren.SelectedListItemIndex).CodeOff, 1)
         ' 4 is ListeAktoren's skin ID, which returns focus to the list after sending.
-        GUIControl.FocusControl(5260, 4)
+        GUIControl.FocusControl(WiD, 4)
         ListeAktoren.Focus = True
 
     End Sub
     Private Sub Green_Click()
         AktorBild1.Visible = False
         Dim SconiC As SendSconi = New SendSconi(Parameter.Aktoren(ListeAktoren.SelectedListItemIndex).CodeOn, 1)
-        GUIControl.FocusControl(5260, 4)
+        GUIControl.FocusControl(WiD, 4)
         ListeAktoren.Focus = True
 
     End Sub
@@ -504,7 +499,7 @@ Public Class GUISconi
         AktorBild1.Visible = False
         ' Dimming sends the on code with the device's DimmAnzahl instead of 1.
         Dim SconiC As SendSconi = New SendSconi(Parameter.Aktoren(ListeAktoren.SelectedListItemIndex).CodeOn, Parameter.Aktoren(ListeAktoren.SelectedListItemIndex).DimmAnzahl)
-        GUIControl.FocusControl(5260, 4)
+        GUIControl.FocusControl(WiD, 4)
         ListeAktoren.Focus = True
 
     End Sub
