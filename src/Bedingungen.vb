@@ -31,14 +31,14 @@ Module Bedingungen
 
     Public Function Bed_Sonnenzeiten(ByVal WinID As Integer) As Boolean
 
-        Dim db_Einst As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=7 OR ID=8", 0, True)
+        Dim db_Einst As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=7 OR ID=8", AbfrageArt.Art.Auswahlabfrage, True)
         ' The conversion to Long rounds the coordinates to whole degrees, so "48.7" becomes 49.
         Dim mLat As Long = db_Einst.DatenausgabeAsString(0, 0)
         Dim mLon As Long = db_Einst.DatenausgabeAsString(0, 1)
 
 
 
-        Dim DBBedSunZeit As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=1", 0, True)
+        Dim DBBedSunZeit As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=1", AbfrageArt.Art.Auswahlabfrage, True)
         If DBBedSunZeit.Dcount = 0 Then
             Return True
         End If
@@ -93,7 +93,7 @@ Module Bedingungen
     ''' and if no such row exists the check passes.
     ''' </summary>
     Public Function Bed_FileExist(ByVal WinID As Integer) As Boolean
-        Dim dbBedFile As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=2", 0, True)
+        Dim dbBedFile As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=2", AbfrageArt.Art.Auswahlabfrage, True)
         For i = 0 To dbBedFile.Dcount - 1
             If dbBedFile.DatenausgabeAsString("Bed_Text1", i).Length > 1 Then
                 If File.Exists(dbBedFile.DatenausgabeAsString("Bed_Text1", i)) Then
@@ -108,7 +108,7 @@ Module Bedingungen
     End Function
 
     Public Function Bed_BetweenTime(ByVal WinID As Integer) As Boolean
-        Dim dbBedBetweenTime As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=3", 0, True)
+        Dim dbBedBetweenTime As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=3", AbfrageArt.Art.Auswahlabfrage, True)
         For i = 0 To dbBedBetweenTime.Dcount - 1
             If dbBedBetweenTime.DatenausgabeAsString("Bed_Text1", i).Length > 0 Then
                 ' Both texts must parse as dates or times, otherwise the cast throws out of this
@@ -132,7 +132,7 @@ Module Bedingungen
     ''' Process.ProcessName, which carries no ".exe" extension.
     ''' </summary>
     Public Function Bed_ProcessRunning(ByVal WinID As Integer) As Boolean
-        Dim dbBedproc As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=4", 0, True)
+        Dim dbBedproc As New myDB("SELECT * FROM tbl_Bedingungen WHERE AktionID=" & WinID & " AND Aktive=True AND Bedingungsart=4", AbfrageArt.Art.Auswahlabfrage, True)
         For i = 0 To dbBedproc.Dcount - 1
             If dbBedproc.DatenausgabeAsString("Bed_Text1", i).Length > 1 Then
                 For Each proc As Process In Process.GetProcesses()

@@ -61,7 +61,7 @@ Module Parameter
 
     End Function
     Public Function LoadNoPic() As String
-        Dim Bildchen As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", 0, False)
+        Dim Bildchen As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", AbfrageArt.Art.Auswahlabfrage, False)
         LoadNoPic = Bildchen.DatenausgabeAsString(0, 0)
 
     End Function
@@ -89,7 +89,7 @@ Module Parameter
         Dim Data() As Byte = New [Byte](1024) {}
         Dim j As Integer = 0
 
-        Dim Broadcast As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=5", 0, True)
+        Dim Broadcast As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=5", AbfrageArt.Art.Auswahlabfrage, True)
         udpClient.Connect(Broadcast.DatenausgabeAsString(0, 0), 12287)
 
         udpClient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, 1)
@@ -118,7 +118,7 @@ Module Parameter
         myLog("Das Magicpaket wurde an den Server gesendet gesendet warte bis Server bereit...")
         myLog("Versuche Server zu erreichen...")
 
-        Dim ServerIP As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=2", 0, True)
+        Dim ServerIP As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=2", AbfrageArt.Art.Auswahlabfrage, True)
 
         If My.Computer.Network.Ping(ServerIP.DatenausgabeAsString(0, 0), 5000) Then
             myLog("Server ist online Signal könnte gesendet werden")
@@ -131,7 +131,7 @@ Module Parameter
         If Versuch < 10 Then
             myLog("Server ist noch nicht online, versuche nochmals. Versuch " & Versuch & " von 10")
             Versuch = Versuch + 1
-            Dim MAC As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=3", 0, True)
+            Dim MAC As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=3", AbfrageArt.Art.Auswahlabfrage, True)
             Return WakeOnLAN(MAC.DatenausgabeAsString(0, 0))
         Else
             myLog("Server konnte nach 10 versuchen immer noch nicht erreicht werden. Vorgang wird abgebrochen", 2)
@@ -150,7 +150,7 @@ Module Parameter
                 Dim InID, OutID As myDB
                 Dim SendOuts, SendIns As SendSconi
                 myLog("Die WindowID hat sich geändert prüfe ob ein Sconisignal für den Ausgang für die ID " & AltID & " hinterlegt ist.")
-                OutID = New myDB("SELECT * FROM tbl_MPActions WHERE MP_id=" & AltID, 0, True)
+                OutID = New myDB("SELECT * FROM tbl_MPActions WHERE MP_id=" & AltID, AbfrageArt.Art.Auswahlabfrage, True)
                 If OutID.Dcount > 0 Then
                     ' Column 4 must hold more than two characters for the leaving signal in column
                     ' 9 to be sent. Entering uses columns 3 and 8 the same way.
@@ -163,7 +163,7 @@ Module Parameter
                     End If
                 End If
                 myLog("Prüfe ob ein Sconisignal für die ID " & ID & " für den Eingang hinterlegt ist.")
-                InID = New myDB("SELECT * FROM tbl_MPActions WHERE MP_id=" & ID, 0, True)
+                InID = New myDB("SELECT * FROM tbl_MPActions WHERE MP_id=" & ID, AbfrageArt.Art.Auswahlabfrage, True)
                 If InID.Dcount > 0 Then
                     If InID.Dcount > 0 And InID.DatenausgabeAsString(3, 0).Length > 2 Then
                         myLog("Für diese ID ist das Signal " & InID.DatenausgabeAsString(8, 0) & " hinterlegt.")

@@ -20,9 +20,9 @@ Public Class SendSconi
             strPath = (Reg.GetValue("ConfigSconi", "Error")) & "/configsconi.exe"
             Reg.Close()
 
-            Dim db_ServerClient As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", 0, True)
-            Dim db_servername As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=2", 0, True)
-            Dim db_port As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=4", 0, True)
+            Dim db_ServerClient As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", AbfrageArt.Art.Auswahlabfrage, True)
+            Dim db_servername As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=2", AbfrageArt.Art.Auswahlabfrage, True)
+            Dim db_port As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=4", AbfrageArt.Art.Auswahlabfrage, True)
 
             ' Setting 1 must be exactly the text "True" for this machine to act as server. Any
             ' other value takes the TCP path.
@@ -30,7 +30,7 @@ Public Class SendSconi
                 myLog("Dieser Rechner ist der Server deshalb wird über SconiCenter gesendet...")
                 ' Setting 2 holds the program path here, and the client path reads the same
                 ' setting as the server host name.
-                Dim db_scname As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=2", 0, False)
+                Dim db_scname As New myDB("SELECT Wert FROM tbl_Einstellungen WHERe ID=2", AbfrageArt.Art.Auswahlabfrage, False)
                 Dim scname As String = db_scname.DatenausgabeAsString(0, 0)
                 myLog("Der Angegebene Pfad zu SconiCenter lautet: " & scname)
                 If File.Exists(scname) Then
@@ -57,13 +57,13 @@ Public Class SendSconi
                     myLog("Server ist erreichbar, Signal könnte versendet werden.")
                 Else
                     myLog(" TCP-Client: Server ist nicht erreichbar")
-                    Dim db_wol As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=6", 0, True)
+                    Dim db_wol As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=6", AbfrageArt.Art.Auswahlabfrage, True)
                     ' With wake-on-LAN enabled, sending goes on even when waking fails. Only a
                     ' disabled setting stops here.
                     If db_wol.DatenausgabeAsString(0, 0) = "True" Then
                         myLog(" TCP-Client: Sende MagicPaket...")
                         Try
-                            Dim db_mac As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=3", 0, True)
+                            Dim db_mac As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=3", AbfrageArt.Art.Auswahlabfrage, True)
                             If WakeOnLAN(db_mac.DatenausgabeAsString(0, 0)) = True Then
                             Else
                                 myLog(" TCP-Client: Server konnte nicht geweckt werde.Signal wurde nicht versendet")

@@ -8,10 +8,10 @@ Module Translate
     ''' only the German list is loaded again and German becomes the language.
     ''' </summary>
     Public Function AktuelleSprache() As Boolean
-        Dim Translation As New myDB("SELECT * FROM tbl_Translate", 0, True)
+        Dim Translation As New myDB("SELECT * FROM tbl_Translate", AbfrageArt.Art.Auswahlabfrage, True)
         Try
             Call myLog("Hole Sprachdateien")
-            Dim Config As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=9", 0, False)
+            Dim Config As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=9", AbfrageArt.Art.Auswahlabfrage, False)
             AktSprache = Config.DatenausgabeAsString(0, 0)
             Call myLog("Aktuelle Sprache ist " & AktSprache)
             TranslationGer = Translation.DatenArray("German")

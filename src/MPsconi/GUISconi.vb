@@ -188,7 +188,7 @@ Public Class GUISconi
         Parameter.myLog("Aktuelle Sprache: " + Translate.AktSprache, 0)
         Parameter.myLog("Hole Sortierung für Aktoren aus der Datenbank...", 0)
         Dim Sort As String = ""
-        Dim DB_Sort As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0, False)
+        Dim DB_Sort As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", AbfrageArt.Art.Auswahlabfrage, False)
         Parameter.myLog("Sortierung: " & DB_Sort.DatenausgabeAsString(0, 0), 0)
 
         ' Codes 0 to 5 map to name, priority or distance, with even codes adding DESC, as the
@@ -225,7 +225,7 @@ Public Class GUISconi
 
         'Akutelle Sortierung aus der Datenbank in den Button einlesen
         Parameter.myLog("Hole aktuelle Sotierung aus der DB und weise dem Button zu...", 0)
-        Dim DB_Sort2 As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0, False)
+        Dim DB_Sort2 As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", AbfrageArt.Art.Auswahlabfrage, False)
         ' This reverses the encoding in Aktorenliste_Sortieren. SelectedItem is code \ 2, and
         ' IsAscending is True for odd codes.
         Select Case DB_Sort2.DatenausgabeAsString(0, 0)
@@ -278,7 +278,7 @@ Public Class GUISconi
             End If
             ' The code is written as a quoted string. The readers compare it against the strings
             ' "0" to "5".
-            Dim DBSort As New myDB("Update tbl_Einstellungen Set Wert='" & Wert & "' where ID=4", 1, False)
+            Dim DBSort As New myDB("Update tbl_Einstellungen Set Wert='" & Wert & "' where ID=4", AbfrageArt.Art.Aktionsabfrage, False)
             Parameter.myLog("Wert wurde gespeichert...Es wurden " & DBSort.AnzQuery & "DS geändert.", 0)
         Else
 
@@ -291,14 +291,14 @@ Public Class GUISconi
             If SortButton.SelectedItem = 2 Then
                 Wert = 4
             End If
-            Dim DBSort As New myDB("Update tbl_Einstellungen Set Wert='" & Wert & "' where ID=4", 1, False)
+            Dim DBSort As New myDB("Update tbl_Einstellungen Set Wert='" & Wert & "' where ID=4", AbfrageArt.Art.Aktionsabfrage, False)
             Parameter.myLog("Wert wurde gespeichert...Es wurden " & DBSort.AnzQuery & "DS geändert.", 0)
         End If
 
 
         Parameter.myLog("Hole Sortierung für Aktoren aus der Datenbank...", 0)
         Dim Sort As String = ""
-        Dim DB_Sort As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", 0, False)
+        Dim DB_Sort As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=4", AbfrageArt.Art.Auswahlabfrage, False)
         Parameter.myLog("Sortierung: " & DB_Sort.DatenausgabeAsString(0, 0), 0)
 
         ' This repeats the mapping in Load_MainWindow, so both must change together.
@@ -417,7 +417,7 @@ Public Class GUISconi
         Log.Info("||SconiPlugin||: Pfad zur DB: " + Parameter.DBPfad())
         ' Sortierung is pasted into the query as an ORDER BY term. Callers pass only the fixed
         ' terms from the sort mapping or the default ID.
-        Dim AktorDB As myDB = New myDB("SELECT * FROM tbl_Aktoren ORDER BY " & Sortierung, 0, False)
+        Dim AktorDB As myDB = New myDB("SELECT * FROM tbl_Aktoren ORDER BY " & Sortierung, AbfrageArt.Art.Auswahlabfrage, False)
         Parameter.Aktoren.Clear()
         ' Parameter.Aktoren and ListeAktoren are filled in the same loop and the same order. That
         ' lets SelectedListItemIndex index both lists everywhere in this class.

@@ -51,8 +51,8 @@ Public Class GuiAmbiente
     Private Function AmbienteAktionen() As myDB
         ' Single quotes are doubled to keep a scene name inside the SQL literal. Only the
         ' first matching row's ID is used.
-        Dim AmbientenID As New myDB("SELECT * FROM tbl_Ambiente WHERE Ambientename = '" & Replace(List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "'", "''") & "'", 0, False)
-        Return New myDB("SELECT * FROM tbl_AmbAktionen WHERE AmbienteID=" & Convert.ToInt32(AmbientenID.DatenausgabeAsString("ID", 0)), 0, False)
+        Dim AmbientenID As New myDB("SELECT * FROM tbl_Ambiente WHERE Ambientename = '" & Replace(List_Ambiente(List_Ambiente.SelectedListItemIndex).Label, "'", "''") & "'", AbfrageArt.Art.Auswahlabfrage, False)
+        Return New myDB("SELECT * FROM tbl_AmbAktionen WHERE AmbienteID=" & Convert.ToInt32(AmbientenID.DatenausgabeAsString("ID", 0)), AbfrageArt.Art.Auswahlabfrage, False)
     End Function
 
     ''' <summary>
@@ -72,7 +72,7 @@ Public Class GuiAmbiente
     End Sub
     Private Sub LoadAmbienteFromDB()
         Me.List_Ambiente.Clear()
-        Dim Ambiente As New myDB("SELECT * FROM tbl_Ambiente", 0, False)
+        Dim Ambiente As New myDB("SELECT * FROM tbl_Ambiente", AbfrageArt.Art.Auswahlabfrage, False)
         For i As Integer = 0 To Ambiente.Dcount - 1
             Me.List_Ambiente.Add(New MediaPortal.GUI.Library.GUIListItem(Ambiente.DatenausgabeAsString("Ambientename", i)))
         Next
