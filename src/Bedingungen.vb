@@ -10,10 +10,10 @@ Module Bedingungen
     Public Function b(ByVal WinID) As Boolean
         ' Every check runs and queries the database even when an earlier one already failed, so
         ' all four results are always logged.
-        Dim bed_sonne As Boolean = CType(Bed_Sonnenzeiten(WinID).ToString, Boolean)
-        Dim bed_process As Boolean = CType(Bed_ProcessRunning(WinID).ToString, Boolean)
-        Dim bed_file As Boolean = CType(Bed_FileExist(WinID).ToString, Boolean)
-        Dim bed_zeit As Boolean = CType(Bed_BetweenTime(WinID).ToString, Boolean)
+        Dim bed_sonne As Boolean = Bed_Sonnenzeiten(WinID)
+        Dim bed_process As Boolean = Bed_ProcessRunning(WinID)
+        Dim bed_file As Boolean = Bed_FileExist(WinID)
+        Dim bed_zeit As Boolean = Bed_BetweenTime(WinID)
 
         myLog("Bedingung Sonnenzeiten:" & bed_sonne.ToString)
         myLog("Bedingung Prozess:" & bed_process.ToString)

@@ -275,7 +275,7 @@ Public Class TimeWatch
         ' Percent of the window elapsed. Example: start 10:00:00, end 10:10:00 (600 s), now
         ' 10:03:00 gives 100*180/600 = 30. It is negative before the start and is rounded to
         ' Integer by the property.
-        temp.ActualProgress = CType(100 * DateDiff(DateInterval.Second, StartTime, Now), Double) / CType(GetDurationInSeconds(StartTime, EndTime), Double)
+        temp.ActualProgress = 100 * DateDiff(DateInterval.Second, StartTime, Now) / GetDurationInSeconds(StartTime, EndTime)
         If temp.StartTime < Now Then
             temp.StartTime = Now
         Else : temp.StartTime = StartTime
@@ -357,7 +357,7 @@ Public Class TimeWatch
                     Dim Start As New SendSconi(StartSignal, StartSignalAnz)
                     RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
                 End If
-                eTemp.ActualProgress = CType(100 * DateDiff(DateInterval.Second, StartTime, Now), Double) / CType(GetDurationInSeconds(StartTime, EndTime), Double)
+                eTemp.ActualProgress = 100 * DateDiff(DateInterval.Second, StartTime, Now) / GetDurationInSeconds(StartTime, EndTime)
                 eTemp.Duration = Duration
 
                 RaiseEvent TimeWatchProgessChanged(Me, eTemp)
@@ -419,7 +419,7 @@ Public Class TimeWatch
     Public Function GetDurationInSeconds(ByVal sT As Date, ByVal eT As Date) As Integer
         ' Whole seconds from sT to eT, negative when eT lies before sT. Example: 10:00:00 to
         ' 10:10:00 gives 600. A span above Integer range throws OverflowException.
-        Return (CType(DateDiff(DateInterval.Second, sT, eT), Int64))
+        Return DateDiff(DateInterval.Second, sT, eT)
     End Function
 End Class
 
