@@ -13,11 +13,9 @@ Public Class SendSconi
 #Region "New"
     Public Sub New(ByRef Befehl As String, Optional ByVal Anzahl As Long = 1)
         Try
-            Dim strPath As String = ""
             Dim Reg As RegistryKey
             Reg = Registry.LocalMachine.OpenSubKey("Software\ConfigSconi")
             myLog("Pfad: " & (Reg.GetValue("ConfigSconi", "Error")))
-            strPath = (Reg.GetValue("ConfigSconi", "Error")) & "/configsconi.exe"
             Reg.Close()
 
             Dim db_ServerClient As New myDB("SELECT Wert FROM tbl_Einstellungen WHERE ID=1", AbfrageArt.Art.Auswahlabfrage, True)

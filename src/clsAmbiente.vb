@@ -150,11 +150,9 @@ Public Class clsAmbiente
                     Dim ReEmu As New SendSconi(Aktion.AktionsName, 1)
                 Case AmbAction.ArtOfAction.CMD
                     Parameter.myLog("Starte CMD", 0)
-                    Dim appCmd As New Process
                     ' Only an existing file is started. A missing one is logged and the scene goes
                     ' on.
                     If File.Exists(Aktion.AktionsName) Then Process.Start(Aktion.AktionsName)?.Dispose() Else Parameter.myLog("Die Datei in der Aktion existiert nicht!!! Datei: " & Aktion.AktionsName, 0)
-                    appCmd.Dispose()
                 ' Pause does nothing here. Its wait is the tick loop below, as for every other
                 ' action.
                 Case AmbAction.ArtOfAction.Pause
