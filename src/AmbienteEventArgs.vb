@@ -7,8 +7,8 @@ Public Class AmbienteEventArgs
     ''' <summary>
     ''' Holds absolute progress in MaxProgress units, not a percentage.
     ''' </summary>
-    Private m_intPercent As Integer
-    Private m_intMAx As Integer
+    Private m_intProgress As Integer
+    Private m_intMax As Integer
     Private m_strName As String
     Private m_strAmbName As String
     Private m_strAmArt As String
@@ -23,19 +23,19 @@ Public Class AmbienteEventArgs
 #Region "Eigenschaften"
     Public Property ActualProgress As Integer
         Get
-            Return Me.m_intPercent
+            Return Me.m_intProgress
         End Get
         Set(value As Integer)
-            Me.m_intPercent = value
+            Me.m_intProgress = value
         End Set
     End Property
 
     Public Property MaxProgress As Integer
         Get
-            Return Me.m_intMAx
+            Return Me.m_intMax
         End Get
         Set(value As Integer)
-            Me.m_intMAx = value
+            Me.m_intMax = value
         End Set
     End Property
 

@@ -163,16 +163,16 @@ Public Class TimeWatch
     ''' <summary>
     ''' Eigenschaft, die bestimmt, ob Event ständig wiederholt wird(neues Anstoßen)
     ''' </summary>
-    Private _Remain As Boolean = False
+    Private _Repeat As Boolean = False
     ''' <summary>
     ''' Enthält Get/Set-Eigenschaft für Wiederholung
     ''' </summary>
     Public Property Repeat() As Boolean
         Get
-            Return _Remain
+            Return _Repeat
         End Get
         Set(ByVal Value As Boolean)
-            _Remain = Value
+            _Repeat = Value
         End Set
     End Property
 
@@ -317,7 +317,7 @@ Public Class TimeWatch
 
             ' Only the constructor call matters here; the object is not kept. The start signal goes
             ' out before TimeWatchStartSignalSend is raised.
-            Dim Test As New SendSconi(StartSignal, StartSignalAnz)
+            Dim Sig As New SendSconi(StartSignal, StartSignalAnz)
 
             RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
         End If
@@ -354,7 +354,7 @@ Public Class TimeWatch
                     StartSignalGesendet = True
                     eTemp.Message = Translate.c(254) + " " + eTemp.TimerID.ToString + ": " + eTemp.StartSignal
                     RaiseEvent TimeWatchMessageChanged(Me, eTemp)
-                    Dim Start As New SendSconi(StartSignal, StartSignalAnz)
+                    Dim Sig As New SendSconi(StartSignal, StartSignalAnz)
                     RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
                 End If
                 eTemp.ActualProgress = 100 * DateDiff(DateInterval.Second, StartTime, Now) / GetDurationInSeconds(StartTime, EndTime)
@@ -374,7 +374,7 @@ Public Class TimeWatch
                         RaiseEvent TimeWatchMessageChanged(Me, eTemp)
                     End If
                     If Not eTemp.Abort Then
-                        Dim Test As New SendSconi(EndSignal, EndSignalAnz)
+                        Dim Sig As New SendSconi(EndSignal, EndSignalAnz)
                     End If
                     If Not eTemp.Abort Then
                         RaiseEvent TimeWatchEndSignalSend(Me, eTemp)
@@ -394,7 +394,7 @@ Public Class TimeWatch
                         eTemp.Duration = Duration
                         eTemp.Message = Translate.c(254) + " " + eTemp.TimerID.ToString + ": " + eTemp.StartSignal
                         RaiseEvent TimeWatchMessageChanged(Me, eTemp)
-                        Dim Test2 As New SendSconi(StartSignal, StartSignalAnz)
+                        Dim Sig As New SendSconi(StartSignal, StartSignalAnz)
                         RaiseEvent TimeWatchStartSignalSend(Me, eTemp)
                     Else
                         ' Without repeat, or after an abort, this tick is the last one.
@@ -524,13 +524,13 @@ Public Class TimeWatchEventArgs : Inherits EventArgs
             _EndSignal = Value
         End Set
     End Property
-    Private _Remain As Boolean = False
+    Private _Repeat As Boolean = False
     Public Property Repeat() As Boolean
         Get
-            Return _Remain
+            Return _Repeat
         End Get
         Set(ByVal Value As Boolean)
-            _Remain = Value
+            _Repeat = Value
         End Set
     End Property
     Public Sub New()

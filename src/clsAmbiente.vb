@@ -69,8 +69,8 @@ Public Class clsAmbiente
 
 
 #Region "Subs'n'Funcs"
-    Public Sub AddAmbienteAction([Ambiente] As AmbAction)
-        Me.AmbList.Add([Ambiente])
+    Public Sub AddAmbienteAction(Aktion As AmbAction)
+        Me.AmbList.Add(Aktion)
     End Sub
 
     ''' <summary>
@@ -81,8 +81,8 @@ Public Class clsAmbiente
         Me.AmbienteBeschreibung = _strBeschreibung
     End Sub
 
-    Public Sub AddAmbienteAction([Ambiente] As AmbAction, _strName As String, _strBeschreibung As String)
-        Me.AmbList.Add([Ambiente])
+    Public Sub AddAmbienteAction(Aktion As AmbAction, _strName As String, _strBeschreibung As String)
+        Me.AmbList.Add(Aktion)
         Me.AmbienteName = _strName
         Me.AmbienteBeschreibung = _strBeschreibung
     End Sub
