@@ -3,7 +3,7 @@
 ''' properties, so the lower bound that the DimmAnzahl setter enforces applies there as well.
 ''' </summary>
 Public Class clsAktoren
-    Private _aID As String
+    Private _aID As Integer
     Private _aAktorenname As String
     ''' <summary>
     ''' Kept unless a constructor passes a description. A passed Nothing replaces it too.
